@@ -262,8 +262,9 @@ Public Class InstallerTests
             run.Form.Close()
             Assert.True(run.Saw("Please wait until installation finishes."))
             Assert.True(run.Form.Visible)
+            Dim shown As Integer = run.Messages.Count
             hanging.Stop()
-            Assert.True(run.WaitFor(Function() Not run.Control("Label2").Visible))
+            Assert.True(run.WaitFor(Function() run.Messages.Count > shown))
         End Using
     End Sub
 
