@@ -27,6 +27,7 @@ Friend Class FormDriver
     Private ReadOnly site As Net.HttpListener
 
     Private Declare Function symlink Lib "libc" (ByVal target As String, ByVal linkPath As String) As Integer
+    Private Declare Function unlink Lib "libc" (ByVal path As String) As Integer
 
     Public Sub New(Optional ByVal siteUp As Boolean = True)
         Directory.CreateDirectory(AppData)
@@ -123,6 +124,7 @@ Friend Class FormDriver
         answerTimer.Stop()
         If site IsNot Nothing Then site.Stop()
         If Form IsNot Nothing AndAlso Not Form.IsDisposed Then Form.Dispose()
+        unlink(Work & "/C:\Minecraft_Backup\")
         Try
             Directory.Delete(Root, True)
         Catch ex As IOException
