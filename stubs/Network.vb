@@ -23,7 +23,6 @@ Namespace My
             IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(destinationFileName))
             Dim request As Net.WebRequest = Net.WebRequest.Create(address)
             request.Timeout = connectionTimeout
-            If Not String.IsNullOrEmpty(userName) Then request.Credentials = New Net.NetworkCredential(userName, password)
             Using response As Net.WebResponse = request.GetResponse(), source As IO.Stream = response.GetResponseStream(), target As New IO.FileStream(destinationFileName, IO.FileMode.Create)
                 source.CopyTo(target)
             End Using
