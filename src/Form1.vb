@@ -54,6 +54,7 @@ Public Class Form1
     Dim forgetodownload As String = "http://www.downloads.example/requisites/1.4.5/"
 
     Dim auxpath As String = appdata & "\brivanor\mod_prerequisites\AuxFix\aux5.class"
+    Dim sharpSha256 As String = "177AE290D0ECA45583CA882D451BB5F8085DBB377B7187EE74D9AC12C5D14AD4"
 
 
     Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
@@ -76,6 +77,7 @@ Public Class Form1
         If Not My.Computer.FileSystem.FileExists(jarPath) Then
             MsgBox("Minecraft.jar file could not be found! Please run minecraft, log in and then use the installer.")
             Me.Close()
+            Exit Sub
         End If
 
         If BackgroundWorker1.IsBusy <> True Then
@@ -92,11 +94,22 @@ Public Class Form1
                 _Downloader = New WebFileDownloader()
 
                 _Downloader.DownloadFileWithProgress("http://www.downloads.example/requisites/vital/ICSharpCode.SharpZipLib.dll", Environment.CurrentDirectory & "\ICSharpCode.SharpZipLib.dll")
+                SharpHashCheck(Environment.CurrentDirectory & "\ICSharpCode.SharpZipLib.dll")
                 Application.Restart()
             End If
         Catch ex As Exception
             MsgBox("Installer cannot download file for resource extracting. Please either restart the installer and try again or run the installer as administrator or download the file manually and place it next to the installer." & vbNewLine & " To download manually open this link in web browser http://www.downloads.example/requisites/1.4.5/ICSharpCode.SharpZipLib.dll")
         End Try
+    End Sub
+    Private Sub SharpHashCheck(ByVal dllPath As String)
+        Dim hash As String
+        Using sha As System.Security.Cryptography.SHA256 = System.Security.Cryptography.SHA256.Create(), dll As FileStream = File.OpenRead(dllPath)
+            hash = BitConverter.ToString(sha.ComputeHash(dll)).Replace("-", "")
+        End Using
+        If Not hash = sharpSha256 Then
+            My.Computer.FileSystem.DeleteFile(dllPath)
+            Throw New IOException("The downloaded ICSharpCode.SharpZipLib.dll is not the one the installer needs and was deleted.")
+        End If
     End Sub
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Try
@@ -148,37 +161,46 @@ Public Class Form1
     End Sub
     Public Sub backup()
         SyncLock ("runner")
-            MsgBox("Depending on how many world saves you have and how big they are the backup might take a while. Please be Patient!")
+            Try
+                MsgBox("Depending on how many world saves you have and how big they are the backup might take a while. Please be Patient!")
 
-            If (Not (System.IO.Directory.Exists("C:\Minecraft_Backup\"))) Then
-                System.IO.Directory.CreateDirectory("C:\Minecraft_Backup\")
-            End If
+                If (Not (System.IO.Directory.Exists("C:\Minecraft_Backup\"))) Then
+                    System.IO.Directory.CreateDirectory("C:\Minecraft_Backup\")
+                End If
 
-            Dim Date1 As String
-            Dim Time1 As String
+                Dim Date1 As String
+                Dim Time1 As String
 
-            Me.Invoke(New MethodInvoker(AddressOf backupy))
+                Me.Invoke(New MethodInvoker(AddressOf backupy))
 
-            Date1 = Format(Now, "dd-MM-yyyy")
-            Time1 = Format(Now, "Hmm")
-            Dim backupDeedAndName As String = Date1 & "@" & Time1
-            Dim backupTitle As String = backupname
+                Date1 = Format(Now, "dd-MM-yyyy")
+                Time1 = Format(Now, "Hmm")
+                Dim backupDeedAndName As String = Date1 & "@" & Time1
+                Dim backupTitle As String = backupname
 
-            Me.Invoke(New MethodInvoker(AddressOf backupy2))
-            If My.Computer.FileSystem.FileExists(appdata & "\.minecraft\screenshots\*.tga") Then
-                Kill(appdata & "\.minecraft\screenshots\*.tga")
-            End If
+                Me.Invoke(New MethodInvoker(AddressOf backupy2))
+                If Dir(appdata & "\.minecraft\screenshots\*.tga") <> "" Then
+                    Kill(appdata & "\.minecraft\screenshots\*.tga")
+                End If
 
-            Dim zipFile As String = "C:\Minecraft_Backup\" & backupDeedAndName & " (" & backupTitle & ").zip"
+                Dim zipFile As String = "C:\Minecraft_Backup\" & backupDeedAndName & " (" & backupTitle & ").zip"
 
-            Me.Invoke(New MethodInvoker(AddressOf backupy3))
+                Me.Invoke(New MethodInvoker(AddressOf backupy3))
 
-            Dim Zipper As New FastZip
+                Dim Zipper As New FastZip
 
-            Zipper.CreateZip(zipFile, minecraft1Path, True, "")
-            MsgBox("A backup of your Minecraft has been created." & vbNewLine & vbNewLine & "It can be found by going to C:\Minecraft_Backup")
+                Zipper.CreateZip(zipFile, minecraft1Path, True, "")
+                MsgBox("A backup of your Minecraft has been created." & vbNewLine & vbNewLine & "It can be found by going to C:\Minecraft_Backup")
 
-            Me.Invoke(New MethodInvoker(AddressOf backup_finish))
+                Me.Invoke(New MethodInvoker(AddressOf backup_finish))
+            Catch ex As Exception
+                Try
+                    threadwork = False
+                    Me.Invoke(New MethodInvoker(AddressOf checkifnotgood))
+                    MsgBox(ex.Message)
+                Catch exz As Exception
+                End Try
+            End Try
         End SyncLock
     End Sub
 
@@ -240,7 +262,7 @@ Public Class Form1
                     _Downloader.DownloadFileWithProgress("http://www.downloads.example/requisites/vital/aux5.class", auxpath)
                 End If
 
-                If Not forgetouse = Nothing Then
+                If Not forgeversion = Nothing Then
 
                     If Not My.Computer.FileSystem.DirectoryExists(forgetouse) Then
                         My.Computer.FileSystem.CreateDirectory(forgetouse)
@@ -497,8 +519,8 @@ Public Class Form1
             ' Cancel the operation silently.
             BackgroundWorker1.CancelAsync()
         Catch
-            Timer1.Enabled = False
-            Label4.Text = modIs & " " & mineccraftversion
+            Me.Invoke(New MethodInvoker(Sub() Timer1.Enabled = False))
+            Me.Invoke(New MethodInvoker(Sub() Label4.Text = modIs & " " & mineccraftversion))
 
             If My.Computer.FileSystem.FileExists(modtemp) Then
                 Dim modFileinfo As System.IO.FileInfo = My.Computer.FileSystem.GetFileInfo(modtemp)
@@ -551,6 +573,7 @@ Public Class Form1
                     End If
                 End If
                 Button1.Enabled = True
+                My.Computer.FileSystem.CreateDirectory(appdata & "\brivanor\mod_temp\")
                 If Not My.Computer.FileSystem.FileExists(modtemp & ".txt") Then
                     My.Computer.FileSystem.WriteAllText(modtemp & ".txt", modVersion_new, False)
                 ElseIf My.Computer.FileSystem.FileExists(modtemp & ".txt") Then
@@ -619,6 +642,7 @@ Public Class Form1
 
             If Not My.Computer.FileSystem.FileExists(Environment.CurrentDirectory & "\ICSharpCode.SharpZipLib.dll") Then
                 My.Computer.Network.DownloadFile("http://www.downloads.example/requisites/vital/ICSharpCode.SharpZipLib.dll", Environment.CurrentDirectory & "\ICSharpCode.SharpZipLib.dll", Nothing, Nothing, True, 2000, True)
+                SharpHashCheck(Environment.CurrentDirectory & "\ICSharpCode.SharpZipLib.dll")
 
             End If
 
@@ -672,8 +696,8 @@ Public Class Form1
         End Try
     End Sub
     Private Sub AuxFixDelete()
+        Dim zip As ICSharpCode.SharpZipLib.Zip.ZipFile = Nothing
         Try
-            Dim zip As ICSharpCode.SharpZipLib.Zip.ZipFile
             zip = New ICSharpCode.SharpZipLib.Zip.ZipFile(jarPath)
             zip.BeginUpdate()
             zip.Delete("aux.class")
@@ -681,11 +705,13 @@ Public Class Form1
             zip.Close()
 
         Catch ex As Exception
+        Finally
+            If zip IsNot Nothing Then zip.Close()
         End Try
     End Sub
     Private Sub AuxFixAdd()
+        Dim zip As ICSharpCode.SharpZipLib.Zip.ZipFile = Nothing
         Try
-            Dim zip As ICSharpCode.SharpZipLib.Zip.ZipFile
             zip = New ICSharpCode.SharpZipLib.Zip.ZipFile(jarPath)
             zip.BeginUpdate()
             zip.Add(auxpath, "aux.class")
@@ -697,6 +723,8 @@ Public Class Form1
             If My.Computer.FileSystem.FileExists(auxpath) Then
                 My.Computer.FileSystem.DeleteFile(auxpath)
             End If
+        Finally
+            If zip IsNot Nothing Then zip.Close()
         End Try
     End Sub
 

@@ -120,7 +120,7 @@ Public Class InstallerTests
     End Sub
 
     <Fact>
-    Public Sub InstallModLeavesOutForgeWhenTheJarHasIt()
+    Public Sub InstallModLeavesOutForgeWhenTheJarHasItOrTheSiteNamesNone()
         Using run As New FormDriver()
             Using zip As New ICSharpCode.SharpZipLib.Zip.ZipFile(run.Jar)
                 zip.BeginUpdate()
@@ -132,6 +132,12 @@ Public Class InstallerTests
             Dim jar As List(Of String) = FormDriver.Entries(run.Jar)
             Assert.Contains("dayz.class", jar)
             Assert.DoesNotContain("forge.class", jar)
+        End Using
+        Using run As New FormDriver()
+            File.WriteAllText(Path.Combine(run.SiteFiles, "mods", "1.4.5", "DayZ1.4.5.txt"), "v1 http://forum.example/topic/dayz-mod/ 0.2.1")
+            Install(run, "No")
+            Assert.True(run.Saw("Day Z Mod Installed"))
+            Assert.DoesNotContain("forge.class", FormDriver.Entries(run.Jar))
         End Using
     End Sub
 
@@ -167,6 +173,13 @@ Public Class InstallerTests
             Assert.Contains("saves/World1/level.dat", entries)
             Assert.DoesNotContain("mods/DayZ/dayz.txt", entries)
             Assert.True(File.Exists(Path.Combine(run.Minecraft, "mods", "DayZ", "dayz.txt")))
+        End Using
+        Using run As New FormDriver()
+            Directory.Delete(run.Backups)
+            Install(run, "Yes")
+            Assert.True(run.WaitFor(Function() Not run.Control("Label2").Visible))
+            Assert.DoesNotContain(run.Messages, Function(m) m.Contains("A backup of your Minecraft has been created."))
+            Assert.Contains("META-INF/MANIFEST.MF", FormDriver.Entries(run.Jar))
         End Using
     End Sub
 
@@ -245,6 +258,15 @@ Public Class InstallerTests
             Assert.False(File.Exists(run.CachedPackage & ".txt"))
             Assert.False(File.Exists(forge))
             Assert.True(File.Exists(Path.Combine(run.Work, "ICSharpCode.SharpZipLib.dll")))
+        End Using
+        Using run As New FormDriver()
+            Dim served As String = Path.Combine(run.SiteFiles, "requisites", "vital", "ICSharpCode.SharpZipLib.dll")
+            File.WriteAllBytes(served, File.ReadAllBytes(served).Take(100000).ToArray())
+            run.Start()
+            CType(run.Control("Restore"), TabControl).SelectedIndex = 2
+            run.Click("Button6")
+            Assert.True(run.Saw("is not the one the installer needs"))
+            Assert.False(File.Exists(Path.Combine(run.Work, "ICSharpCode.SharpZipLib.dll")))
         End Using
     End Sub
 
