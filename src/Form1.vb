@@ -120,6 +120,7 @@ Public Class Form1
 
         Catch ex As Exception
             SharpDownloadCheck()
+            Exit Sub
         End Try
 
         InstallMod()
