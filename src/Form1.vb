@@ -29,7 +29,7 @@ Public Class Form1
 
 
     Dim threadwork As Boolean
-    Dim tempp() As String
+    Dim versionParts() As String
     Dim version_info As String
 
     Dim modVersion_Installed As String
@@ -44,7 +44,7 @@ Public Class Form1
     Dim version As String = "v1"
 
     Dim msgboxname As String = modIs & " Mod Installed"
-    Dim mineccraftversion As String = " for Minecraft 1.4.5"
+    Dim minecraftversion As String = " for Minecraft 1.4.5"
     Dim backupname As String = "Before Installing " & modIs
 
     Private WithEvents _Downloader As WebFileDownloader
@@ -138,8 +138,8 @@ Public Class Form1
                 Label2.Visible = True
                 Label2.Text = ("Backing Up Minecraft..")
                 threadwork = True
-                Dim myPlayThread As New System.Threading.Thread(AddressOf backup)
-                myPlayThread.Start()
+                Dim backupThread As New System.Threading.Thread(AddressOf backup)
+                backupThread.Start()
             ElseIf result = MsgBoxResult.No Then
                 Label2.Visible = True
                 Label2.Text = ("Installing Mod..")
@@ -176,7 +176,7 @@ Public Class Form1
 
                 Date1 = Format(Now, "dd-MM-yyyy")
                 Time1 = Format(Now, "Hmm")
-                Dim backupDeedAndName As String = Date1 & "@" & Time1
+                Dim backupDateAndTime As String = Date1 & "@" & Time1
                 Dim backupTitle As String = backupname
 
                 Me.Invoke(New MethodInvoker(AddressOf backupy2))
@@ -184,7 +184,7 @@ Public Class Form1
                     Kill(appdata & "\.minecraft\screenshots\*.tga")
                 End If
 
-                Dim zipFile As String = "C:\Minecraft_Backup\" & backupDeedAndName & " (" & backupTitle & ").zip"
+                Dim zipFile As String = "C:\Minecraft_Backup\" & backupDateAndTime & " (" & backupTitle & ").zip"
 
                 Me.Invoke(New MethodInvoker(AddressOf backupy3))
 
@@ -304,14 +304,14 @@ Public Class Form1
                 If Not My.Computer.FileSystem.FileExists(savePath & "fmlversion.properties") Then
 
                     If My.Computer.FileSystem.FileExists(forgetouse & forgeversion) Then
-                        Dim forgeJar1 As New FastZip
-                        forgeJar1.ExtractZip(forgetouse & forgeversion, modPath, "")
+                        Dim forgeJar As New FastZip
+                        forgeJar.ExtractZip(forgetouse & forgeversion, modPath, "")
                     End If
 
                 End If
                 If My.Computer.FileSystem.FileExists(modtemp) Then
-                    Dim modJar3 As New FastZip
-                    modJar3.ExtractZip(modtemp, modPath, "")
+                    Dim modJar As New FastZip
+                    modJar.ExtractZip(modtemp, modPath, "")
                 End If
 
                 If My.Computer.FileSystem.DirectoryExists(classPath) Then
@@ -352,7 +352,7 @@ Public Class Form1
 
                 Me.Invoke(New MethodInvoker(AddressOf instally12))
                 If My.Computer.FileSystem.DirectoryExists(resPath) Then
-                    Me.Invoke(New MethodInvoker(AddressOf terra))
+                    Me.Invoke(New MethodInvoker(AddressOf instally13))
                     Dim dirInfos = New DirectoryInfo(resPath).GetFileSystemInfos()
                     For Each fileInfos In dirInfos
 
@@ -521,7 +521,7 @@ Public Class Form1
             BackgroundWorker1.CancelAsync()
         Catch
             Me.Invoke(New MethodInvoker(Sub() Timer1.Enabled = False))
-            Me.Invoke(New MethodInvoker(Sub() Label4.Text = modIs & " " & mineccraftversion))
+            Me.Invoke(New MethodInvoker(Sub() Label4.Text = modIs & " " & minecraftversion))
 
             If My.Computer.FileSystem.FileExists(modtemp) Then
                 Dim modFileinfo As System.IO.FileInfo = My.Computer.FileSystem.GetFileInfo(modtemp)
@@ -560,12 +560,12 @@ Public Class Form1
             If Not version_info = Nothing Then
                 Timer1.Enabled = False
                 Dim lines() As String = version_info.Split(New String() {}, StringSplitOptions.RemoveEmptyEntries)
-                tempp = lines
-                modVersion_new = tempp(2).Trim
-                If tempp.Count > 3 Then
-                    forgeversion = tempp(3).Trim()
+                versionParts = lines
+                modVersion_new = versionParts(2).Trim
+                If versionParts.Count > 3 Then
+                    forgeversion = versionParts(3).Trim()
                 End If
-                Label4.Text = modIs & " " & modVersion_new & mineccraftversion
+                Label4.Text = modIs & " " & modVersion_new & minecraftversion
 
                 If My.Computer.FileSystem.FileExists(modtemp) Then
                     Dim templength As Long = My.Computer.FileSystem.GetFileInfo(modtemp).Length
@@ -589,14 +589,14 @@ Public Class Form1
                     End If
                 End If
 
-                If Not tempp(0) = "" Then
-                    If Not tempp(0) = version Then
+                If Not versionParts(0) = "" Then
+                    If Not versionParts(0) = version Then
 
                         Dim result As MsgBoxResult = MsgBox("There is an updated installer for this mod!" & vbNewLine & "Would you like to visit installer page for download?", MsgBoxStyle.YesNo)
 
                         If result = MsgBoxResult.Yes Then
                             Try
-                                Dim updatePage As String = tempp(1).Trim
+                                Dim updatePage As String = versionParts(1).Trim
                                 If updatePage.StartsWith("http://", StringComparison.OrdinalIgnoreCase) OrElse updatePage.StartsWith("https://", StringComparison.OrdinalIgnoreCase) Then
                                     System.Diagnostics.Process.Start(updatePage)
                                 End If
@@ -657,9 +657,9 @@ Public Class Form1
     End Sub
     Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
         Try
-            Dim ZHandler As DialogResult
-            ZHandler = MessageBox.Show("Clear all mods in the mods folder?", "Delete Confirm", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
-            If ZHandler = Windows.Forms.DialogResult.Yes Then
+            Dim result As DialogResult
+            result = MessageBox.Show("Clear all mods in the mods folder?", "Delete Confirm", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+            If result = Windows.Forms.DialogResult.Yes Then
 
                 If Not My.Computer.FileSystem.DirectoryExists(mods1Path) Then
                     My.Computer.FileSystem.CreateDirectory(mods1Path)
@@ -677,9 +677,9 @@ Public Class Form1
     End Sub
     Private Sub Button8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button8.Click
         Try
-            Dim ZHandler As DialogResult
-            ZHandler = MessageBox.Show("Clear all config files in the config folder?", "Delete Confirm", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
-            If ZHandler = Windows.Forms.DialogResult.Yes Then
+            Dim result As DialogResult
+            result = MessageBox.Show("Clear all config files in the config folder?", "Delete Confirm", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+            If result = Windows.Forms.DialogResult.Yes Then
 
                 If Not My.Computer.FileSystem.DirectoryExists(configPath) Then
                     My.Computer.FileSystem.CreateDirectory(configPath)
@@ -780,7 +780,7 @@ Public Class Form1
         ProgressBar1.Value = 37
         Label2.Text = "adding resources"
     End Sub
-    Private Sub terra()
+    Private Sub instally13()
         ProgressBar1.Value = 39
 
     End Sub
