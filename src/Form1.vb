@@ -177,14 +177,13 @@ Public Class Form1
                 Date1 = Format(Now, "dd-MM-yyyy")
                 Time1 = Format(Now, "Hmm")
                 Dim backupDateAndTime As String = Date1 & "@" & Time1
-                Dim backupTitle As String = backupname
 
                 Me.Invoke(New MethodInvoker(AddressOf backupy2))
                 If Dir(appdata & "\.minecraft\screenshots\*.tga") <> "" Then
                     Kill(appdata & "\.minecraft\screenshots\*.tga")
                 End If
 
-                Dim zipFile As String = "C:\Minecraft_Backup\" & backupDateAndTime & " (" & backupTitle & ").zip"
+                Dim zipFile As String = "C:\Minecraft_Backup\" & backupDateAndTime & " (" & backupname & ").zip"
 
                 Me.Invoke(New MethodInvoker(AddressOf backupy3))
 
@@ -459,10 +458,6 @@ Public Class Form1
     End Sub
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         Try
-            Dim appdata As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
-            Dim minecraftfolder As String = appdata & "\.minecraft"
-            Dim modsTOdel As String = ""
-
             Dim result As MsgBoxResult = MsgBox("Are you sure you wish to restore to earlier backup?", MsgBoxStyle.YesNo)
             If result = MsgBoxResult.Yes Then
 
@@ -480,11 +475,9 @@ Public Class Form1
                 Label3.Refresh()
                 Label3.Text = ("Please Wait... Restoring")
 
-                modsTOdel = TextBox1.Text
-
                 Dim restoreFromBackup As New FastZip
 
-                restoreFromBackup.ExtractZip(modsTOdel, minecraft1Path, "")
+                restoreFromBackup.ExtractZip(TextBox1.Text, minecraft1Path, "")
 
                 Beep()
                 MsgBox("Your backup has been restored.")
@@ -559,8 +552,7 @@ Public Class Form1
         Try
             If Not version_info = Nothing Then
                 Timer1.Enabled = False
-                Dim lines() As String = version_info.Split(New String() {}, StringSplitOptions.RemoveEmptyEntries)
-                versionParts = lines
+                versionParts = version_info.Split(New String() {}, StringSplitOptions.RemoveEmptyEntries)
                 modVersion_new = versionParts(2).Trim
                 If versionParts.Count > 3 Then
                     forgeversion = versionParts(3).Trim()
