@@ -209,38 +209,38 @@ Public Class Form1
             Try
 
                 Me.Invoke(New MethodInvoker(AddressOf instally3))
-                If My.Computer.FileSystem.DirectoryExists(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\brivanor\") Then
+                If My.Computer.FileSystem.DirectoryExists(appdata & "\brivanor\") Then
                     Dim fileCount As Integer
 
                     Me.Invoke(New MethodInvoker(AddressOf instally4))
 
-                    For Each FoundFile As String In My.Computer.FileSystem.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\brivanor\", FileIO.SearchOption.SearchAllSubDirectories, "*1.3.2*")
+                    For Each FoundFile As String In My.Computer.FileSystem.GetFiles(appdata & "\brivanor\", FileIO.SearchOption.SearchAllSubDirectories, "*1.3.2*")
 
                         fileCount = fileCount + 1
                         Me.Invoke(New MethodInvoker(Sub() Label2.Text = "clearing " & fileCount))
                         My.Computer.FileSystem.DeleteFile(FoundFile)
                     Next
 
-                    For Each FoundFile As String In My.Computer.FileSystem.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\brivanor\", FileIO.SearchOption.SearchAllSubDirectories, "*1.3.1*")
+                    For Each FoundFile As String In My.Computer.FileSystem.GetFiles(appdata & "\brivanor\", FileIO.SearchOption.SearchAllSubDirectories, "*1.3.1*")
                         fileCount = fileCount + 1
                         Me.Invoke(New MethodInvoker(Sub() Label2.Text = "clearing " & fileCount))
                         My.Computer.FileSystem.DeleteFile(FoundFile)
                     Next
 
-                    For Each FoundFile As String In My.Computer.FileSystem.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\brivanor\", FileIO.SearchOption.SearchAllSubDirectories, "*1.2.5*")
+                    For Each FoundFile As String In My.Computer.FileSystem.GetFiles(appdata & "\brivanor\", FileIO.SearchOption.SearchAllSubDirectories, "*1.2.5*")
                         fileCount = fileCount + 1
                         Me.Invoke(New MethodInvoker(Sub() Label2.Text = "clearing " & fileCount))
                         My.Computer.FileSystem.DeleteFile(FoundFile)
                     Next
 
-                    For Each FoundFile As String In My.Computer.FileSystem.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\brivanor\", FileIO.SearchOption.SearchAllSubDirectories, "*1.4.2*")
+                    For Each FoundFile As String In My.Computer.FileSystem.GetFiles(appdata & "\brivanor\", FileIO.SearchOption.SearchAllSubDirectories, "*1.4.2*")
 
                         fileCount = fileCount + 1
                         Me.Invoke(New MethodInvoker(Sub() Label2.Text = "clearing " & fileCount))
                         My.Computer.FileSystem.DeleteFile(FoundFile)
                     Next
 
-                    For Each FoundFile As String In My.Computer.FileSystem.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\brivanor\", FileIO.SearchOption.SearchAllSubDirectories, "*Forge*")
+                    For Each FoundFile As String In My.Computer.FileSystem.GetFiles(appdata & "\brivanor\", FileIO.SearchOption.SearchAllSubDirectories, "*Forge*")
 
                         fileCount = fileCount + 1
                         Me.Invoke(New MethodInvoker(Sub() Label2.Text = "checking " & fileCount))
@@ -255,8 +255,8 @@ Public Class Form1
 
                 Me.Invoke(New MethodInvoker(AddressOf instally5))
                 If Not My.Computer.FileSystem.FileExists(auxpath) Then
-                    If Not My.Computer.FileSystem.DirectoryExists(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\brivanor\mod_prerequisites\AuxFix\") Then
-                        My.Computer.FileSystem.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\brivanor\mod_prerequisites\AuxFix\")
+                    If Not My.Computer.FileSystem.DirectoryExists(appdata & "\brivanor\mod_prerequisites\AuxFix\") Then
+                        My.Computer.FileSystem.CreateDirectory(appdata & "\brivanor\mod_prerequisites\AuxFix\")
                     End If
                     _Downloader = New WebFileDownloader()
                     _Downloader.DownloadFileWithProgress("http://www.downloads.example/requisites/vital/aux5.class", auxpath)
@@ -497,8 +497,8 @@ Public Class Form1
 
     End Sub
     Private Sub Label5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Label5.Click
-        If My.Computer.FileSystem.DirectoryExists("C:\Minecraft_Backup") Then
-            System.Diagnostics.Process.Start("C:\Minecraft_Backup")
+        If My.Computer.FileSystem.DirectoryExists(minecraftBackup) Then
+            System.Diagnostics.Process.Start(minecraftBackup)
         End If
 
     End Sub
